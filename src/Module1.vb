@@ -95,9 +95,9 @@ Module Module1
             'Prompt user to enter employee name
             Console.Write("Enter Employee Name (1-20 characters / nothing to quit): ")
             empName = Console.ReadLine
-            ' Trimming first means an entry of only spaces counts as blank and ends input. The
-            ' 20-character limit applies to the trimmed name.
-            empName = empName.Trim()
+            ' Trimming first means an entry of only spaces, or the end of input, counts as blank
+            ' and ends input. The 20-character limit applies to the trimmed name.
+            empName = If(empName, "").Trim()
 
             'Check employee name 
             isOkay = True
@@ -236,12 +236,13 @@ Module Module1
             'Check pay rate
             isOkay = True
 
-            ' Val is only tested against text that IsNumeric has already accepted as a number.
+            ' CSng is only tested against text that IsNumeric has already accepted as a number, and
+            ' tests the same value that is returned.
             If Not IsNumeric(empHourlyRate) Then
                 isOkay = False
             Else
                 'Hourly rate must not be negative and cannot be more than 99.99
-                If Val(empHourlyRate) < 0 Or Val(empHourlyRate) > 99.99 Then
+                If CSng(empHourlyRate) < 0 Or CSng(empHourlyRate) > 99.99 Then
                     ' Capping at 99.99 keeps the "Standard" text at most 5 characters: 99.99 gives
                     ' "99.99", and 5 gives "5.00", padded to " 5.00".
                     isOkay = False

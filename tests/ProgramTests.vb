@@ -62,19 +62,19 @@ Public Class ProgramTests
                           "", "12a", "12345", "42",
                           "", "Abcdefghijklmnopqrstuv", "Driver",
                           "2/30/2020", "5/6/2007",
-                          "abc", "100", "-1", "9.5",
+                          "abc", "100", "-1", "1,000", "9.5",
                           "")
         Assert.Equal({"Dan                   42     Driver               5/6/2007   9.50"}, written)
         Assert.Equal(1, Count("Invalid employee name."))
         Assert.Equal(3, Count("Invalid department number."))
         Assert.Equal(2, Count("Invalid job title."))
         Assert.Equal(1, Count("Invalid hire date."))
-        Assert.Equal(3, Count("Invalid hourly rate."))
+        Assert.Equal(4, Count("Invalid hourly rate."))
         Assert.Equal(3, Count("Enter Employee Name"))
         Assert.Equal(4, Count("Enter Dept"))
         Assert.Equal(3, Count("Enter Job Title"))
         Assert.Equal(2, Count("Enter Hire Date"))
-        Assert.Equal(4, Count("Enter Hourly Rate"))
+        Assert.Equal(5, Count("Enter Hourly Rate"))
     End Sub
 
     <Fact>
